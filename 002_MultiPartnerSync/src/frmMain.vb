@@ -3,7 +3,7 @@ Imports RegistryStudio.RegistryAccess
 
 Partial Public Class frmMain
 
-  Private AppPath As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().GetName().CodeBase)
+  Private AppPath As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
   Private reg As New RegistryStudio.RegistryAccess()
   Private KeyRegister As String = "SOFTWARE\Microsoft\Windows CE Services\Partners"
   Private PId As String
@@ -268,7 +268,7 @@ Partial Public Class frmMain
     Next
     ds.WriteXml(relPath)
 
-    frmMain_Load(sender, e)
+    SetConfigXml(PName)
 
   End Sub
 
