@@ -43,16 +43,17 @@ static Key *find_key(const char *path)
     return NULL;
 }
 
-static int is_below(const char *path, const char *key)
+/* Whether path is the key itself or a key below it. */
+static int is_within(const char *path, const char *key)
 {
     size_t n = strlen(key);
-    return strncasecmp(path, key, n) == 0 && path[n] == '\\';
+    return strncasecmp(path, key, n) == 0 && (path[n] == 0 || path[n] == '\\');
 }
 
 static int key_exists(const char *path)
 {
     for (int i = 0; i < nkeys; i++)
-        if (strcasecmp(keys[i].path, path) == 0 || is_below(keys[i].path, path)) return 1;
+        if (is_within(keys[i].path, path)) return 1;
     return 0;
 }
 
@@ -195,7 +196,7 @@ int RegDeleteKeyW(int hkey, const char *lpSubKey)
     load();
     int found = key_exists(path), kept = 0;
     for (int i = 0; i < nkeys; i++) {
-        if (strcasecmp(keys[i].path, path) == 0 || is_below(keys[i].path, path))
+        if (is_within(keys[i].path, path))
             free_key(&keys[i]);
         else
             keys[kept++] = keys[i];
