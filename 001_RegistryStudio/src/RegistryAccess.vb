@@ -75,11 +75,7 @@ Public Class RegistryAccess
 
     'Handles of Registry key
     Public Enum HKEYConstants
-        ''' <summary>
-        ''' This is &amp;H80000002 read as a signed 32-bit Integer; both roots must fit in Integer
-        ''' for the CInt casts.
-        ''' </summary>
-        HKEY_LOCAL_MACHINE = -2147483646
+        HKEY_LOCAL_MACHINE = &H80000002
         HKEY_CURRENT_USER = &H80000001
     End Enum
 
