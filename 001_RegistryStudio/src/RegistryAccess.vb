@@ -201,7 +201,7 @@ Public Class RegistryAccess
                 sValue = vValue & ControlChars.NullChar
                 ' Find the length of the new value for the key
                 SetValueEx = RegSetValueEx(CInt(hkey), sValueName, 0, CInt(lType), _
-                            sValue.ToString(), Len(sValue) * 2)
+                            sValue, Len(sValue) * 2)
                 'Values defined as DWORD
             Case RegValueType.REG_DWORD
                 ' Text that is not numeric, or a number outside the Integer range, throws here.
@@ -245,8 +245,8 @@ Public Class RegistryAccess
     Public Sub SaveSetting(ByVal h As HKEYConstants, ByVal RegKey As String, _
                                 ByVal ValueName As String, ByVal Value As String, ByVal rType As RegValueType)
         'Save a new Setting to the registry
-        CreateNewKey(CInt(h), RegKey)
-        SetKeyValue(CInt(h), RegKey, ValueName, Value, CInt(rType))
+        CreateNewKey(h, RegKey)
+        SetKeyValue(h, RegKey, ValueName, Value, rType)
     End Sub
 
     Public Sub DeleteKey(ByVal h As HKEYConstants, ByVal RegKey As String)
