@@ -57,7 +57,7 @@ Partial Public Class frmMain
       SetConfigXml(PName)
 
     Catch nExc As Exception
-      MsgBox("Request to Connect ActiveSync before using this program", 48)
+      MsgBox("Request to Connect ActiveSync before using this program", MsgBoxStyle.Exclamation)
     End Try
     lbInfo.Text = "Welcome to Multi Partnership Sync" & vbCrLf & "Please select your Synchronize profile."
   End Sub
@@ -70,7 +70,7 @@ Partial Public Class frmMain
       cmdNew.Enabled = True
       lbList.Enabled = True
     Else
-      MsgBox("Complete synchronize is require", 16)
+      MsgBox("Complete synchronize is require", MsgBoxStyle.Critical)
     End If
   End Sub
 
