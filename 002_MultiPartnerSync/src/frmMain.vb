@@ -125,9 +125,9 @@ Partial Public Class frmMain
 
   Sub UpdatePartnerProfile(ByVal PartnerName As String, ByVal PId As String, ByVal PName As String, ByVal PDesc As String)
 
-    Dim CheckName As String = reg.GetSetting(HKEYConstants.HKEY_LOCAL_MACHINE, ("SOFTWARE\Microsoft\Windows CE Services\Partners\MultiPartner Sync\" & PartnerName), "PId")
+    Dim CheckPId As String = reg.GetSetting(HKEYConstants.HKEY_LOCAL_MACHINE, ("SOFTWARE\Microsoft\Windows CE Services\Partners\MultiPartner Sync\" & PartnerName), "PId")
 
-    If Not CheckName = PId Then
+    If Not CheckPId = PId Then
 
       reg.SaveSetting(HKEYConstants.HKEY_LOCAL_MACHINE, ("SOFTWARE\Microsoft\Windows CE Services\Partners\MultiPartner Sync\" & PartnerName), "PId", PId, RegValueType.REG_DWORD)
       reg.SaveSetting(HKEYConstants.HKEY_LOCAL_MACHINE, ("SOFTWARE\Microsoft\Windows CE Services\Partners\MultiPartner Sync\" & PartnerName), "PName", PName, RegValueType.REG_SZ)
