@@ -113,7 +113,7 @@ Public Class FrmMainTests
         StartWithTwo()
         form.lbList.SelectedIndex = 1
 
-        form.mnuDetete.PerformClick()
+        form.mnuDelete.PerformClick()
         Assert.Equal({"OFFICEPC : [Default]"}, Items())
         form.Close()
         Start()
@@ -130,11 +130,11 @@ Public Class FrmMainTests
 
         form.lbList.SelectedIndex = 0
         popup.Invoke(form.ContextMenu1, {EventArgs.Empty})
-        Assert.False(form.mnuToDefault.Enabled Or form.mnuDetete.Enabled)
+        Assert.False(form.mnuToDefault.Enabled Or form.mnuDelete.Enabled)
 
         form.lbList.SelectedIndex = 1
         popup.Invoke(form.ContextMenu1, {EventArgs.Empty})
-        Assert.True(form.mnuToDefault.Enabled And form.mnuDetete.Enabled)
+        Assert.True(form.mnuToDefault.Enabled And form.mnuDelete.Enabled)
     End Sub
 
     <Fact>

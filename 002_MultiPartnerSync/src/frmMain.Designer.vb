@@ -17,7 +17,7 @@ Partial Public Class frmMain
   Friend WithEvents cmdSave As System.Windows.Forms.Button
   Friend WithEvents Label1 As System.Windows.Forms.Label
   Friend WithEvents ContextMenu1 As System.Windows.Forms.ContextMenu
-  Friend WithEvents mnuDetete As System.Windows.Forms.MenuItem
+  Friend WithEvents mnuDelete As System.Windows.Forms.MenuItem
   Friend WithEvents mnuToDefault As System.Windows.Forms.MenuItem
   Friend WithEvents MenuItem1 As System.Windows.Forms.MenuItem
 
@@ -30,7 +30,7 @@ Partial Public Class frmMain
     Me.lbList = New System.Windows.Forms.ListBox
     Me.ContextMenu1 = New System.Windows.Forms.ContextMenu
     Me.mnuToDefault = New System.Windows.Forms.MenuItem
-    Me.mnuDetete = New System.Windows.Forms.MenuItem
+    Me.mnuDelete = New System.Windows.Forms.MenuItem
     Me.lbInfo = New System.Windows.Forms.Label
     Me.cmdSave = New System.Windows.Forms.Button
     Me.Label1 = New System.Windows.Forms.Label
@@ -64,17 +64,17 @@ Partial Public Class frmMain
     'ContextMenu1
     '
     Me.ContextMenu1.MenuItems.Add(Me.mnuToDefault)
-    Me.ContextMenu1.MenuItems.Add(Me.mnuDetete)
+    Me.ContextMenu1.MenuItems.Add(Me.mnuDelete)
     '
     'mnuToDefault
     '
     Me.mnuToDefault.Enabled = False
     Me.mnuToDefault.Text = "Set Default"
     '
-    'mnuDetete
+    'mnuDelete
     '
-    Me.mnuDetete.Enabled = False
-    Me.mnuDetete.Text = "Delete"
+    Me.mnuDelete.Enabled = False
+    Me.mnuDelete.Text = "Delete"
     '
     'lbInfo
     '

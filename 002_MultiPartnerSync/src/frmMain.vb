@@ -251,7 +251,7 @@ Partial Public Class frmMain
     SetConfigXml(lbList.Text.Replace(" : [Default]", ""))
   End Sub
 
-  Private Sub mnuDetete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDetete.Click
+  Private Sub mnuDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDelete.Click
     Dim relPath As String = AppPath & "\config.xml"
     Dim index As Integer = lbList.SelectedIndex
     Dim ds As DataSet = New DataSet("MultiPartnership")
@@ -275,10 +275,10 @@ Partial Public Class frmMain
   Private Sub ContextMenu1_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContextMenu1.Popup
     If lbList.Text.IndexOf(" : [Default]") > 0 Then
       mnuToDefault.Enabled = False
-      mnuDetete.Enabled = False
+      mnuDelete.Enabled = False
     Else
       mnuToDefault.Enabled = True
-      mnuDetete.Enabled = True
+      mnuDelete.Enabled = True
     End If
   End Sub
 
