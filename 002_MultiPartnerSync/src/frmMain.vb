@@ -253,7 +253,6 @@ Partial Public Class frmMain
 
   Private Sub mnuDelete_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuDelete.Click
     Dim relPath As String = AppPath & "\config.xml"
-    Dim index As Integer = lbList.SelectedIndex
     Dim ds As DataSet = New DataSet("MultiPartnership")
     Dim CDataRow As DataRow
     Dim PartnershipName As String
