@@ -101,7 +101,7 @@ Public Class RegistryAccess
         Dim hNewKey As Long
         Dim lResult As Long
 
-        lResult = RegCreateKeyEx(CInt(lSection), sNewKeyName, 0, "", 0, _
+        lResult = RegCreateKeyEx(CInt(lSection), sNewKeyName, 0, "", REG_OPTION_NON_VOLATILE, _
                         KEY_ALL_ACCESS, 0, hNewKey, lResult)
         RegCloseKey(CInt(hNewKey))
 
